@@ -49,7 +49,7 @@ Public Class index
         PictureBox1.ImageLocation = Application.StartupPath & "\skins\default.png"
 
         'load button1 image
-        PictureBox2.Image = My.Resources.Resource1.button1
+        PictureBox2.Image = My.Resources.Resources.button1
 
         'navigate browser to blank doc
         WebBrowser1.Navigate("about:blank")
@@ -81,14 +81,14 @@ Public Class index
     Private Sub PictureBox2_MouseEnter1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox2.MouseEnter
         If Not cntrlDis Then
             'change button hover
-            PictureBox2.Image = My.Resources.Resource1.button2
+            PictureBox2.Image = My.Resources.Resources.button2
         End If
     End Sub
 
     Private Sub PictureBox2_MouseLeave(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox2.MouseLeave
         If Not cntrlDis Then
             'change button back
-            PictureBox2.Image = My.Resources.Resource1.button1
+            PictureBox2.Image = My.Resources.Resources.button1
         End If
     End Sub
 
@@ -682,7 +682,7 @@ Public Class index
             ComboBox2.Enabled = False
             TextBox1.Enabled = False
             PictureBox2.Enabled = False
-            PictureBox2.Image = My.Resources.Resource1.button0
+            PictureBox2.Image = My.Resources.Resources.button0
             cntrlDis = True
         Else
             'enable
@@ -694,7 +694,7 @@ Public Class index
             End If
             TextBox1.Enabled = True
             PictureBox2.Enabled = True
-            PictureBox2.Image = My.Resources.Resource1.button1
+            PictureBox2.Image = My.Resources.Resources.button1
             cntrlDis = False
         End If
     End Sub
