@@ -302,6 +302,7 @@ Public Class index
             respStream = WResp.GetResponseStream()
             reader = New StreamReader(respStream, System.Text.Encoding.ASCII)
             ret = reader.ReadToEnd()
+            WResp.Close()
             If ret = "TRUE" Then
                 new_version = True
             Else

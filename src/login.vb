@@ -76,6 +76,7 @@ Public Class login
                 myResponseStream = myWebResponse.GetResponseStream()
                 myStreamReader = New System.IO.StreamReader(myResponseStream, System.Text.Encoding.ASCII)
                 htm_result = myStreamReader.ReadToEnd()
+                myWebResponse.Close()
                 If htm_result = "FAIL" Then
                     'login failed
                     authd = False
@@ -143,6 +144,7 @@ Public Class login
                     myResponseStream = myWebResponse.GetResponseStream()
                     myStreamReader = New System.IO.StreamReader(myResponseStream, System.Text.Encoding.ASCII)
                     htm_result = myStreamReader.ReadToEnd()
+                    myWebResponse.Close()
                     If htm_result = "FAIL" Then
                         'login failed
                         authd = False

@@ -33,6 +33,7 @@ Public Class register
                 myResponseStream = myWebResponse.GetResponseStream()
                 myStreamReader = New System.IO.StreamReader(myResponseStream, System.Text.Encoding.ASCII)
                 htm_result = myStreamReader.ReadToEnd()
+                myWebResponse.Close()
                 If htm_result = "FAIL" Then
                     'registration failed
                     TextBox1.Focus()

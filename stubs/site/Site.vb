@@ -41,7 +41,9 @@ Module Site
                 Dim stream As NetworkStream = client.GetStream()
                 Dim reader As New StreamReader(stream, Encoding.ASCII)
                 'request line: GET http://host/apps/page.php?query HTTP/1.1 (through a proxy) or GET /apps/page.php?query HTTP/1.1
-                Dim target As String = reader.ReadLine().Split(" "c)(1)
+                Dim requestLine As String = reader.ReadLine()
+                If requestLine Is Nothing Then Return
+                Dim target As String = requestLine.Split(" "c)(1)
                 Do While reader.ReadLine() <> ""
                 Loop
                 Dim uri As New Uri(New Uri("http://localhost/"), target)
