@@ -29,6 +29,9 @@ Public Class index
             i += 1
         Next
 
+        'set default image
+        PictureBox1.ImageLocation = Application.StartupPath & "\skins\default.png"
+
         'load skin.xml
         If File.Exists(Application.StartupPath & "\skin.xml") Then
             Call skinXML(Application.StartupPath & "\skin.xml")
@@ -44,9 +47,6 @@ Public Class index
 
         'set combobox2
         ComboBox2.Text = ComboBox2.Items(0)
-
-        'set default image
-        PictureBox1.ImageLocation = Application.StartupPath & "\skins\default.png"
 
         'load button1 image
         PictureBox2.Image = My.Resources.Resources.button1

@@ -10,14 +10,14 @@ Friend Class Site
     Public ReadOnly Port As Integer
     Private ReadOnly process As Process
 
-    Public Sub New(newest As Integer)
+    Public Sub New(newest As Integer, Optional download As String = "zalmenia.exe")
         Dim probe As New TcpListener(IPAddress.Loopback, 0)
         probe.Start()
         Port = CType(probe.LocalEndpoint, IPEndPoint).Port
         probe.Stop()
         Dim dir As String = Application.StartupPath
         process = Process.Start(New ProcessStartInfo("mono", String.Join(" ", Path.Combine(dir, "site.exe"), Port,
-            Path.Combine(Path.GetTempPath(), "zalmenia-tests-accounts-" & Port & ".txt"), newest, Path.Combine(dir, "zalmenia.exe"))) With {.UseShellExecute = False})
+            Path.Combine(Path.GetTempPath(), "zalmenia-tests-accounts-" & Port & ".txt"), newest, Path.Combine(dir, download))) With {.UseShellExecute = False})
         For tries = 1 To 100
             Try
                 Using c As New TcpClient("127.0.0.1", Port)

@@ -21,7 +21,7 @@ Module Runner
                                       Console.WriteLine("FAIL " & info.TestDisplayName & ": " & info.ExceptionMessage & vbLf & info.ExceptionStackTrace)
                                   End Sub
             runner.OnExecutionComplete = Sub(info) done.Set()
-            runner.Start(typeName:=Environment.GetEnvironmentVariable("TESTS"), parallel:=False)
+            runner.Start(parallel:=False)
             done.WaitOne()
             Do While runner.Status <> AssemblyRunnerStatus.Idle
                 Thread.Sleep(100)
