@@ -29,12 +29,12 @@ Public Class index
             i += 1
         Next
 
-        'set default image
-        PictureBox1.ImageLocation = Application.StartupPath & "\skins\default.png"
-
         'load skin.xml
         If File.Exists(Application.StartupPath & "\skin.xml") Then
             Call skinXML(Application.StartupPath & "\skin.xml")
+        Else
+            'set default image
+            PictureBox1.ImageLocation = Application.StartupPath & "\skins\default.png"
         End If
 
         'create session folder

@@ -96,7 +96,13 @@ Public MustInherit Class ProgramTest
         Return texts
     End Function
 
-    'runs action; the file dialog with this title it opens gets the file name and its OK button
+    'runs action, which is to show no message box
+    Protected Shared Sub Quietly(action As Action)
+        Dim texts As List(Of String) = Answer(action)
+        If texts.Count > 0 Then Throw New Xunit.Sdk.XunitException("unexpected message box: " & texts(0))
+    End Sub
+
+    'runs action; the file dialog it opens gets the file name and its OK button
     Protected Shared Sub ChooseFile(dialog As FileDialog, fileName As String, action As Action)
         Dim flags As BindingFlags = BindingFlags.Instance Or BindingFlags.NonPublic
         Using timer As New Timer With {.Interval = 50}
@@ -133,8 +139,7 @@ Public MustInherit Class ProgramTest
     'signs in through the sign-in window; the main window it opens
     Protected Shared Function SignIn() As index
         EnsureAccount()
-        ShowLogin().Button1.PerformClick()
-        Pump()
+        Quietly(AddressOf ShowLogin().Button1.PerformClick)
         Return Global.zalmenia.My.MyProject.Forms.index
     End Function
 
@@ -167,8 +172,7 @@ Public MustInherit Class ProgramTest
     'types a keyword into the main window and clicks its search button
     Protected Shared Sub Search(f As index, keyword As String)
         f.TextBox1.Text = keyword
-        GetType(Control).GetMethod("OnClick", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(f.PictureBox2, {EventArgs.Empty})
-        Pump()
+        Quietly(Sub() GetType(Control).GetMethod("OnClick", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(f.PictureBox2, {EventArgs.Empty}))
     End Sub
 
     Protected Shared Function Shows(f As index, id As String) As Boolean
