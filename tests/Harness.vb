@@ -143,6 +143,14 @@ Public MustInherit Class ProgramTest
         Return Global.zalmenia.My.MyProject.Forms.index
     End Function
 
+    'the main window after a new search for LORD in Nahum, found once: at letter 230, skip 28
+    Protected Shared Function SearchLord() As index
+        Dim f As index = SignIn()
+        f.ComboBox1.SelectedItem = "nahum"
+        Search(f, "lord")
+        Return f
+    End Function
+
     'the text the main window's browser shows
     Protected Shared Function Page(f As index) As String
         Return String.Join(vbLf, f.WebBrowser1.Controls(0).Controls.Cast(Of Control)().Select(Function(c) c.Text))

@@ -31,9 +31,7 @@ Public Class MainWindowTests
 
     <Fact>
     Public Sub ViewMatrixLinkOpensTheResultsViewerUrl()
-        Dim f As index = SignIn()
-        f.ComboBox1.SelectedItem = "nahum"
-        Search(f, "lord")
+        Dim f As index = SearchLord()
         Dim url As String = "http://www.belmevan.example/apps/viewer.php?grp=LORD&chain=LORD:230:28;&bid=30&u=" & User & "&token=" & Module1.hash
         Assert.Equal("window.external.openLink(""" & url & """);return false;", FindLink(f, "View Matrix").LinkData)
         'openLink hands the url to Process.Start, which Mono cannot open here

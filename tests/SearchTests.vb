@@ -3,14 +3,6 @@ Imports System.IO
 Public Class SearchTests
     Inherits ProgramTest
 
-    'the main window after a new search for LORD in Nahum, found once: at letter 230, skip 28
-    Private Function SearchLord() As index
-        Dim f As index = SignIn()
-        f.ComboBox1.SelectedItem = "nahum"
-        Search(f, "lord")
-        Return f
-    End Function
-
     <Fact>
     Public Sub NewSearchListsEachMatchAndKeepsItInTheHistory()
         Dim f As index = SearchLord()
