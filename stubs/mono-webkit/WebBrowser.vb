@@ -105,6 +105,7 @@ Namespace Mono.WebKit
         Friend Events As Dispatcher
         Private currentDocument As Document
         Private currentUrl As String = "about:blank"
+        Private navigationProxy As Object
 
         Public Function Load(handle As IntPtr, width As Integer, height As Integer) As Boolean
             host = CType(Control.FromHandle(handle), System.Windows.Forms.WebBrowser)
@@ -137,7 +138,8 @@ Namespace Mono.WebKit
 
         Public ReadOnly Property Navigation As Object
             Get
-                Return Dispatcher.Wrap(GetType(INavigation), Me)
+                If navigationProxy Is Nothing Then navigationProxy = Dispatcher.Wrap(GetType(INavigation), Me)
+                Return navigationProxy
             End Get
         End Property
 
