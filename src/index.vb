@@ -283,6 +283,7 @@ Public Class index
         Dim objReader As New IO.StreamReader(bookName)
         'dump into string 
         Dim ret As String = objReader.ReadToEnd()
+        objReader.Close()
         'return
         Return ret
     End Function
@@ -486,13 +487,13 @@ Public Class index
             'sample
             Dim smpl As String = sample(v1, store_book(Application.StartupPath & "\books\jps\" & book & ".eng"))
             'prepare link
-            url = "http://www.belmevan.example/apps/viewer.php?grp=" & group.Substring(0, group.Length - 1).Replace("+", "%2B") & _
-              "&chain=" & txt & "&bid=" & get_book_id(book) & "&u=" & username & "&token=" & hash
+            url = "http://www.belmevan.example/apps/viewer.php?grp=" & Uri.EscapeDataString(group) & _
+              "&chain=" & Uri.EscapeDataString(txt) & "&bid=" & get_book_id(book) & "&u=" & username & "&token=" & hash
 
             'write to browser
             ret = ret & "<div style='margin-bottom:10px;'>" & vbCrLf '- main wrapper
             'output group
-            ret = ret & "<p><span style='color:#000000;font-weight:bold;'>" & td & "</span></p>" & vbCrLf
+            ret = ret & "<p><span style='color:#000000;font-weight:bold;'>" & Net.WebUtility.HtmlEncode(td) & "</span></p>" & vbCrLf
 
             'output metadata
             ret = ret & "<p><span style='color:#666666;'>Found in " & mfu(book) & first & " at " & v1 & ":" & v2 & ".</span></p>" & vbCrLf
@@ -501,7 +502,7 @@ Public Class index
             ret = ret & "<p><span style='color:#000000;'><b>" & smpl.Substring(0, 1) & "</b>" & smpl.Substring(1, smpl.Length - 1) & " <strong>...</strong></span></p>" & vbCrLf
 
             'output link
-            ret = ret & "<p><a style='color:#22b4dd;text-decoartion:underline;' title='" & group & "' href='#' onclick='window.external.openLink(" & Chr(34) & url & Chr(34) & ");return false;' id='lnk_" & e & _
+            ret = ret & "<p><a style='color:#22b4dd;text-decoartion:underline;' title='" & Net.WebUtility.HtmlEncode(group) & "' href='#' onclick='window.external.openLink(" & Chr(34) & url & Chr(34) & ");return false;' id='lnk_" & e & _
               "' onmouseover='link_swap(" & Chr(34) & "lnk_" & e & Chr(34) & ",0," & Chr(34) & "#22b4dd" & Chr(34) & ")' onmouseout='link_swap(" & Chr(34) & "lnk_" & e & Chr(34) & ",1," & Chr(34) & "#22b4dd" & Chr(34) & ")'>" & "View Matrix</a></p>" & vbCrLf
             ret = ret & "</div>" & vbCrLf '- end main wrapper
 
@@ -643,6 +644,7 @@ Public Class index
             ComboBox2.Enabled = True
             'set changeState value
             changeState = True
+            saveState = False
 
         Else
             'clear browser
@@ -653,7 +655,7 @@ Public Class index
         Label4.Text = "Results for " & TextBox1.Text.ToUpper
         ToolStripStatusLabel1.Text = "Done"
         'notify user of first 10
-        If comps >= 9 Then
+        If comps >= 10 Then
             'save label4 text to variable
             label_4 = Label4.Text
             Label4.Text = "Before You Proceed..."
@@ -763,6 +765,7 @@ Public Class index
         Catch ex As Exception
             ' Catch errors and display a message
             MsgBox(ex.ToString, MsgBoxStyle.Critical, "XML Read Error")
+            incompatible = True
 
         End Try
     End Sub
@@ -882,6 +885,7 @@ Public Class index
                     Dim guess As String = keyword
                     'dump to string and truncate for faster processing
                     Dim book_content As String = objReader.ReadToEnd
+                    objReader.Close()
                     Dim content As String = book_content.Substring(index)
                     Application.DoEvents()
                     'update progress
@@ -939,8 +943,8 @@ Public Class index
                                                                                     "\books\jps\" & book & ".eng"))
                                         'build url
                                         Dim url As String = "http://www.belmevan.example/apps/viewer.php?grp=" & _
-                                              group_formatted_title.Replace("+", "%2B") & _
-                                              "&chain=" & group_item.Replace("-", "") & "&bid=" & _
+                                              Uri.EscapeDataString(group_formatted_title) & _
+                                              "&chain=" & Uri.EscapeDataString(group_item.Replace("-", "")) & "&bid=" & _
                                               get_book_id(book) & "&u=" & username & "&token=" & hash
                                         'output title
                                         If group_formatted_title.Length > 20 Then
@@ -949,7 +953,7 @@ Public Class index
                                         'write to output
                                         total = total & "<div style='margin-bottom:10px;'>" & vbCrLf '- main wrapper
                                         'output group
-                                        total = total & "<p><span style='color:#000000;font-weight:bold;'>" & group_formatted_title & "</span></p>" & vbCrLf
+                                        total = total & "<p><span style='color:#000000;font-weight:bold;'>" & Net.WebUtility.HtmlEncode(group_formatted_title) & "</span></p>" & vbCrLf
                                         'output metadata
                                         total = total & "<p><span style='color:#666666;'>Found in " & mfu(book) & _
                                             " starting at " & temp(0) & ":" & xels(0) & ".</span></p>" & vbCrLf
@@ -959,7 +963,7 @@ Public Class index
                                                                  sp.Substring(1, sp.Length - 1) & " <strong>...</strong></span></p>" & vbCrLf
                                         'output link
                                         total = total & "<p><a style='color:#22b4dd;text-decoartion:underline;' title='" & _
-                                                                                  group_formatted & _
+                                                                                  Net.WebUtility.HtmlEncode(group_formatted) & _
                                           "' href='#' onclick='window.external.openLink(" & Chr(34) & url & Chr(34) & _
                                                                                   ");return false;' id='lnk_" & cmp & _
                                           "' onmouseover='link_swap(" & Chr(34) & "lnk_" & cmp & _
@@ -985,7 +989,7 @@ Public Class index
                         'check for bypass
                         If bypass Then
                             'set changeState boolean
-                            If repeats Then changeState = True
+                            If repeats Then changeState = True : saveState = False
                             Exit For
                         End If
                     Next
@@ -1256,6 +1260,7 @@ Public Class index
 
                 End If
             Loop
+            reader.Close()
         Catch ex As Exception
             'show error
             MsgBox(ex.ToString, MsgBoxStyle.Critical, "XML Read Error")

@@ -42,8 +42,8 @@ Public Class login
 
     End Function
     Private Sub storeXML(ByVal doc As String)
+        Dim xTR As New System.Xml.XmlTextReader(doc)
         Try
-            Dim xTR As New System.Xml.XmlTextReader(doc)
             xTR.XmlResolver = Nothing
             Do While xTR.Read()
                 If xTR.NodeType = Xml.XmlNodeType.Element And xTR.Name = "login" Then
@@ -53,10 +53,10 @@ Public Class login
                     password = xTR.ReadString
                 End If
             Loop
-            xTR.Close()
         Catch ex As Exception
             MsgBox(ex.ToString, MsgBoxStyle.Critical, "XML Read Error")
         End Try
+        xTR.Close()
     End Sub
 
 

@@ -114,8 +114,24 @@ Public Class SearchTests
     End Sub
 
     <Fact>
+    Public Sub OpenShowsMarkupInTheSessionAsText()
+        Dim f As index = SignIn()
+        Dim file As String = Path.Combine(Path.GetTempPath(), "session-" & Guid.NewGuid().ToString("N") & ".xml")
+        IO.File.WriteAllText(file, Module1.XMLHeader & "&lt;b&gt;LORD&lt;/b&gt;:230:28;-" & Module1.XMLMiddle & "nahum" & Module1.XMLFooter)
+        Quietly(Sub() ChooseFile(f.OpenFileDialog1, file, AddressOf f.OpenToolStripMenuItem.PerformClick))
+        Assert.StartsWith("<b>LORD</b>" & vbLf & "Found in Nahum starting at 230:28.", Page(f))
+        Assert.Contains("?grp=%3Cb%3ELORD%3C%2Fb%3E&", CStr(FindLink(f, "View Matrix").LinkData))
+        Search(f, "god")
+        Click(f, "OK, show me the results...")
+        Assert.StartsWith("<b>LORD</b>+GOD" & vbLf, Page(f))
+    End Sub
+
+    <Fact>
     Public Sub ClosingWithUnsavedResultsAsksToSave()
         Dim f As index = SearchLord()
+        'a search after a save is unsaved again
+        ChooseFile(f.SaveFileDialog1, Path.Combine(Path.GetTempPath(), "session-" & Guid.NewGuid().ToString("N") & ".xml"), AddressOf f.SaveAsToolStripMenuItem.PerformClick)
+        Search(f, "lord")
         Assert.Equal({"Would you like to save changes?"}, Answer(AddressOf f.Close, DialogResult.Cancel))
         Assert.True(f.IsDisposed)
     End Sub
