@@ -183,6 +183,11 @@ Public MustInherit Class ProgramTest
         Quietly(Sub() GetType(Control).GetMethod("OnClick", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(f.PictureBox2, {EventArgs.Empty}))
     End Sub
 
+    'a new file name in the temporary folder
+    Protected Shared Function TempFile(name As String, extension As String) As String
+        Return Path.Combine(Path.GetTempPath(), name & "-" & Guid.NewGuid().ToString("N") & extension)
+    End Function
+
     Protected Shared Function Shows(f As index, id As String) As Boolean
         Return Not f.WebBrowser1.Document.GetElementById(id).Style.Contains("display:none")
     End Function

@@ -90,7 +90,7 @@ Public Class SearchTests
     <Fact>
     Public Sub SaveAsAndOpenGiveBackTheSession()
         Dim f As index = SearchLord()
-        Dim file As String = Path.Combine(Path.GetTempPath(), "session-" & Guid.NewGuid().ToString("N") & ".xml")
+        Dim file As String = TempFile("session", ".xml")
         ChooseFile(f.SaveFileDialog1, file, AddressOf f.SaveAsToolStripMenuItem.PerformClick)
         Assert.Equal(Module1.XMLHeader & "LORD:230:28;-" & Module1.XMLMiddle & "nahum" & Module1.XMLFooter, IO.File.ReadAllText(file))
         Assert.Equal("Saved", f.ToolStripStatusLabel1.Text)
@@ -106,7 +106,7 @@ Public Class SearchTests
     <Fact>
     Public Sub OpenRefusesASessionWithoutBook()
         Dim f As index = SignIn()
-        Dim file As String = Path.Combine(Path.GetTempPath(), "session-" & Guid.NewGuid().ToString("N") & ".xml")
+        Dim file As String = TempFile("session", ".xml")
         IO.File.WriteAllText(file, Module1.XMLHeader & "LORD:230:28;-</item></session>")
         Dim texts As List(Of String) = Answer(Sub() ChooseFile(f.OpenFileDialog1, file, AddressOf f.OpenToolStripMenuItem.PerformClick))
         Assert.Equal({"The file you selected is not compatible with this software or is corrupt."}, texts)
@@ -116,7 +116,7 @@ Public Class SearchTests
     <Fact>
     Public Sub OpenShowsMarkupInTheSessionAsText()
         Dim f As index = SignIn()
-        Dim file As String = Path.Combine(Path.GetTempPath(), "session-" & Guid.NewGuid().ToString("N") & ".xml")
+        Dim file As String = TempFile("session", ".xml")
         IO.File.WriteAllText(file, Module1.XMLHeader & "&lt;b&gt;LORD&lt;/b&gt;:230:28;-" & Module1.XMLMiddle & "nahum" & Module1.XMLFooter)
         Quietly(Sub() ChooseFile(f.OpenFileDialog1, file, AddressOf f.OpenToolStripMenuItem.PerformClick))
         Assert.StartsWith("<b>LORD</b>" & vbLf & "Found in Nahum starting at 230:28.", Page(f))
@@ -130,7 +130,7 @@ Public Class SearchTests
     Public Sub ClosingWithUnsavedResultsAsksToSave()
         Dim f As index = SearchLord()
         'a search after a save is unsaved again
-        ChooseFile(f.SaveFileDialog1, Path.Combine(Path.GetTempPath(), "session-" & Guid.NewGuid().ToString("N") & ".xml"), AddressOf f.SaveAsToolStripMenuItem.PerformClick)
+        ChooseFile(f.SaveFileDialog1, TempFile("session", ".xml"), AddressOf f.SaveAsToolStripMenuItem.PerformClick)
         Search(f, "lord")
         Assert.Equal({"Would you like to save changes?"}, Answer(AddressOf f.Close, DialogResult.Cancel))
         Assert.True(f.IsDisposed)
@@ -139,7 +139,7 @@ Public Class SearchTests
     <Fact>
     Public Sub DisplayChangesTheSkinAndTheNextStartShowsIt()
         Dim f As index = SignIn()
-        Dim skin As String = Path.Combine(Path.GetTempPath(), "skin-" & Guid.NewGuid().ToString("N") & ".png")
+        Dim skin As String = TempFile("skin", ".png")
         IO.File.Copy(Path.Combine(Application.StartupPath, "skins", "default.png"), skin)
         ChooseFile(f.OpenFileDialog2, skin, AddressOf f.DisplayToolStripMenuItem.PerformClick)
         Assert.Equal(skin, f.PictureBox1.ImageLocation)
