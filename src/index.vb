@@ -903,7 +903,7 @@ Public Class index
                                 'set shadow current key
                                 Dim sk = 1
                                 'create current char variable
-                                Dim chars As String = guess.Substring(0, 1), sxxk As Boolean = True
+                                Dim chars As String = guess.Substring(0, 1), match As Boolean = True
                                 'shadow for loop
                                 For sk = 1 To guess.Length
                                     'check for index out of range
@@ -913,7 +913,7 @@ Public Class index
                                         'run the check
                                         If Not content.Substring(tloc, 1) = guess.Substring(sk, 1) Then
                                             'cancel
-                                            sxxk = False
+                                            match = False
                                             'exit sub for loop
                                             Exit For
                                         End If
@@ -931,7 +931,7 @@ Public Class index
                                 'check for possible valid result
                                 If index + key <= index + (markerSet(0).Length - 1) * CInt(xels(0)) Then
                                     'check for valid word match
-                                    If sxxk = True And chars = guess Then
+                                    If match = True And chars = guess Then
                                         'format group
                                         Dim group_formatted_title As String = format_group(topics(i) & ":" & TextBox1.Text.ToUpper)
                                         Dim group_formatted As String = group_formatted_title
