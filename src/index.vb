@@ -1270,11 +1270,9 @@ Public Class index
 
     Private Sub UndoToolStripMenuItem_Click(sender As System.Object, e As System.EventArgs) Handles UndoToolStripMenuItem.Click
         'go back
-        'clone list
-        Dim lst() As String = old_items
         If Not oldIndex = 0 Then
             oldIndex += -1
-            current_items = lst(oldIndex)
+            current_items = old_items(oldIndex)
 
             'save to current results
             Dim nhtml As String = open_write_xml(current_items, current_book)
@@ -1303,13 +1301,11 @@ Public Class index
 
     Private Sub RedoToolStripMenuItem_Click(sender As System.Object, e As System.EventArgs) Handles RedoToolStripMenuItem.Click
         'go forward
-        'clone list
-        Dim lst() As String = old_items
         'get first empty index
-        Dim nth As Integer = getNothingIndex(lst)
+        Dim nth As Integer = getNothingIndex(old_items)
         If Not oldIndex = nth - 1 Then
             oldIndex += 1
-            current_items = lst(oldIndex)
+            current_items = old_items(oldIndex)
 
             'save to current results
             Dim nhtml As String = open_write_xml(current_items, current_book)
